@@ -276,6 +276,18 @@ private object DeleteCookieFiles()
 }
 
 /// <summary>
+/// Returns the path of a special folder through SHGetSpecialFolderPath, with a trailing backslash so
+/// that file names can be appended to it.
+/// </summary>
+private string sty6aofsK(SpecialFolderId folder)
+{
+    string path = new string('\0', PathBufferSize);
+    SHGetSpecialFolderPath(0, ref path, (short)folder, false);
+    int end = path.IndexOf('\0');
+    return (end < 0 ? path : path.Substring(0, end)) + "\\";
+}
+
+/// <summary>
 /// Recursive copy of an ADO recordset into a late-bound 2-D array, one record per row. The caller
 /// owns the grid and must size it for every row and column written, including rows added by child
 /// recordsets; this method never resizes it. Rows are shared across recursion through the ref grid,

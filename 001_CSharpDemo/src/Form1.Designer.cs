@@ -128,6 +128,7 @@ namespace CSharp_Demo
 	   this.Button7.TabIndex = 26;
 	   this.Button7.Text = "Update Block Attribute Values";
 	   this.Button7.UseVisualStyleBackColor = true;
+	   this.Button7.Click += new System.EventHandler(this.Button7_Click);
 	   //ListView1
 	   this.ListView1.Location = new System.Drawing.Point(11, 215);
 	   this.ListView1.Name = "ListView1";

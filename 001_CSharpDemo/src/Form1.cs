@@ -57,7 +57,7 @@ public partial class Form1 : System.Windows.Forms.Form
 	   msg = o.OpenDrawing(path + "attext.dwg","");
 	   // The array is filled through the ref argument. If nothing comes back it stays null, which
 	   // the branch below handles.
-	   n = o.CreateBlockAttributeArray(ref array,GardeVel.DWGminer.DrawingSpaceType.dsModel,"","","",GardeVel.DWGminer.DrawingFieldType.FieldValue,true,null);
+	   n = o.CreateBlockAttributeArray(ref array,GardeVel.DWGminer.DrawingSpaceType.dwgModel,"","","",GardeVel.DWGminer.DrawingFieldType.dwgDrawingFullName,true,null);
 	   // The values are already in the array, so the drawing can be closed before the export.
 	   msg = o.CloseDrawing();
 	   if (array == null) {
@@ -100,12 +100,12 @@ public partial class Form1 : System.Windows.Forms.Form
 	   
 	   msg = o.OpenDrawing(path + "attext.dwg","");
 	   // CreateXML's eight flags pick which chapters are written. In this file, the first flag
-	   // pairs with ChapterType.FindText, the fourth with LayerList and the last with Text. The
+	   // pairs with ChapterType.dwgBlocksAndAttributes, the fourth with dwgLayers and the last with dwgText. The
 	   // chapter read back must be one that was written.
 	   msg = o.CreateXML(path + "attext.xml",1,0,0,0,0,0,0,0);
 	   msg = o.CloseDrawing();
 	   // Filters use a SQL-like syntax with quoted literals and % as the wildcard.
-	   n = o.XMLfileToArray(path + "attext.xml",GardeVel.DWGminer.ChapterType.FindText,ref array,true,"LAYOUT = 'model' AND LAYERNAME = 'xt'",null,GardeVel.DWGminer.DrawingFieldType.FieldValue);
+	   n = o.XMLfileToArray(path + "attext.xml",GardeVel.DWGminer.ChapterType.dwgBlocksAndAttributes,ref array,true,"LAYOUT = 'model' AND LAYERNAME = 'xt'",null,GardeVel.DWGminer.DrawingFieldType.dwgDrawingFullName);
 	   
 	   string xltype = path + "block.xls";
 	   if (xlver > 11) {
@@ -133,11 +133,11 @@ public partial class Form1 : System.Windows.Forms.Form
 	   msg = o.OpenDrawing(path + "attext.dwg","");
 	   msg = o.CreateXML(path + "attext.xml",1,0,0,0,0,0,0,0);
 	   msg = o.CloseDrawing();
-	   n = o.XMLfileToArray(path + "attext.xml",GardeVel.DWGminer.ChapterType.FindText,ref array,true,"LAYOUT = 'model'",null,GardeVel.DWGminer.DrawingFieldType.FieldValue);
+	   n = o.XMLfileToArray(path + "attext.xml",GardeVel.DWGminer.ChapterType.dwgBlocksAndAttributes,ref array,true,"LAYOUT = 'model'",null,GardeVel.DWGminer.DrawingFieldType.dwgDrawingFullName);
 	   if (System.IO.File.Exists(path + "attext.htm")) {
 	      System.IO.File.Delete(path + "attext.htm");
 	   }
-	   n = o.ArrayToHTMLFile(((System.Array)array),path + "attext.htm","ATTEXT.DWG","ATTEXT.DWG",path + "image.jpg","",GardeVel.DWGminer.TableAlignType.taCenter,"","#FFD700",1,"black",2,2,10,GardeVel.DWGminer.TableAlignType.taLeft,false,true,false,18,false);
+	   n = o.ArrayToHTMLFile(((System.Array)array),path + "attext.htm","ATTEXT.DWG","ATTEXT.DWG",path + "image.jpg","",GardeVel.DWGminer.TableAlignType.dwgCenter,"","#FFD700",1,"black",2,2,10,GardeVel.DWGminer.TableAlignType.dwgLeft,false,true,false,18,false);
 	   if (System.IO.File.Exists(path + "attext.htm")) {
 	      System.Diagnostics.Process.Start(path + "attext.htm");
 	   }
@@ -153,7 +153,7 @@ public partial class Form1 : System.Windows.Forms.Form
 	   msg = o.OpenDrawing(path + "attext.dwg","");
 	   msg = o.CreateXML(path + "attext.xml",1,0,0,0,0,0,0,0);
 	   msg = o.CloseDrawing();
-	   n = o.XMLfileToArray(path + "attext.xml",GardeVel.DWGminer.ChapterType.FindText,ref array,true,"LAYOUT = 'model'",null,GardeVel.DWGminer.DrawingFieldType.FieldValue);
+	   n = o.XMLfileToArray(path + "attext.xml",GardeVel.DWGminer.ChapterType.dwgBlocksAndAttributes,ref array,true,"LAYOUT = 'model'",null,GardeVel.DWGminer.DrawingFieldType.dwgDrawingFullName);
 	   if (System.IO.File.Exists(path + "attext.csv")) {
 	      System.IO.File.Delete(path + "attext.csv");
 	   }
@@ -176,7 +176,7 @@ public partial class Form1 : System.Windows.Forms.Form
 	   msg = o.OpenDrawing(path + "attext.dwg","");
 	   msg = o.CreateXML(path + "attext.xml",0,0,0,1,0,0,0,0);
 	   msg = o.CloseDrawing();
-	   n = o.XMLfileToArray(path + "attext.xml",GardeVel.DWGminer.ChapterType.LayerList,ref array,false,"NAME LIKE 'x%'",null,GardeVel.DWGminer.DrawingFieldType.FieldValue);
+	   n = o.XMLfileToArray(path + "attext.xml",GardeVel.DWGminer.ChapterType.dwgLayers,ref array,false,"NAME LIKE 'x%'",null,GardeVel.DWGminer.DrawingFieldType.dwgDrawingFullName);
 	   n = o.ArrayToListView(array,ListView1,null);
 	}
 	private void Button6_Click(object sender, System.EventArgs e)
@@ -189,7 +189,7 @@ public partial class Form1 : System.Windows.Forms.Form
 	   msg = o.CloseDrawing();
 	   // The grid reads the flattened copy, filtered to layers starting with x and sorted by
 	   // layout, then tag.
-	   n = o.FlattenXMLfile(path + "attext.xml",path + "flat.xml",GardeVel.DWGminer.ChapterType.FindText,GardeVel.DWGminer.DrawingFieldType.FieldValue);
+	   n = o.FlattenXMLfile(path + "attext.xml",path + "flat.xml",GardeVel.DWGminer.ChapterType.dwgBlocksAndAttributes,GardeVel.DWGminer.DrawingFieldType.dwgDrawingFullName);
 	   ds = (System.Data.DataSet)o.XMLFileToDataGrid(path + "flat.xml",DataGrid1,"LayerName LIKE 'x%'","Layout,AttributeTag");
 	   
 	   // A null data set means the flattened file could not be loaded.
@@ -203,6 +203,21 @@ public partial class Form1 : System.Windows.Forms.Form
 	      drows = dt.Rows.Count;
 	      MessageBox.Show("Make some changes in column 'AttributeValue' then click button 'Update Block Attribute Values'");
 	   }
+	}
+	private void Button7_Click(object sender, System.EventArgs e)
+	{
+	   string ret = o.OpenDrawing(path + "attext.dwg","");
+	   // drows is set only by Button6, so before the grid is filled no row is updated. The value
+	   // comes from column 17 and the handle from column 14 of flat.xml, in the grid's sorted order.
+	   for (int i = 0; i < drows; i++) {
+	      ret = o.UpdateBlockAttribute(Convert.ToString(DataGrid1[i,17]),Convert.ToString(DataGrid1[i,14]));
+	      if (ret != "OK") {
+	         MessageBox.Show("Unable to update row " + (i + 1) + ", handle " + DataGrid1[i,14]);
+	      }
+	   }
+	   ret = o.SaveDrawing(path + "attext.dwg",GardeVel.DWGminer.SaveAutoCADversionType.dwgSaveAsDefault);
+	   ret = o.CloseDrawing();
+	   MessageBox.Show("Done!");
 	}
 	private void Button8_Click(object sender, System.EventArgs e)
 	{
@@ -221,7 +236,7 @@ public partial class Form1 : System.Windows.Forms.Form
 	   // The drawing is closed once the XML is written; the array below is read from that file,
 	   // not from the open drawing.
 	   o.CloseDrawing();
-	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.FindText,ref vResult,true,"LayerName LIKE 'x%'",flds,GardeVel.DWGminer.DrawingFieldType.FieldAll);
+	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgBlocksAndAttributes,ref vResult,true,"LayerName LIKE 'x%'",flds,GardeVel.DWGminer.DrawingFieldType.dwgNone);
 	   if (vResult == null) {
 	      MessageBox.Show("Information not found.");
 	      return ;
@@ -262,9 +277,9 @@ public partial class Form1 : System.Windows.Forms.Form
 	      p = i;
 	   }
 	   // The edited drawing is written back over the same file in its existing format version.
-	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.SameAsDrawing);
+	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.dwgSaveAsDefault);
 	   o.OpenDrawing(sFile,"");
-	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.FindText,ref vResult,true,"LayerName LIKE 'x%'",flds,GardeVel.DWGminer.DrawingFieldType.FieldAll);
+	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgBlocksAndAttributes,ref vResult,true,"LayerName LIKE 'x%'",flds,GardeVel.DWGminer.DrawingFieldType.dwgNone);
 	   msg = null;
 	   v = (System.Array)vResult;
 	   nc = 0;
@@ -294,9 +309,9 @@ public partial class Form1 : System.Windows.Forms.Form
 	         o.UpdateBlockAttribute(s.Replace(msg,s),v.GetValue(n,0).ToString());
 	      }
 	   }
-	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.SameAsDrawing);
+	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.dwgSaveAsDefault);
 	   o.OpenDrawing(sFile,"");
-	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.FindText,ref vResult,true,"LayerName LIKE 'x*'",flds,GardeVel.DWGminer.DrawingFieldType.FieldAll);
+	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgBlocksAndAttributes,ref vResult,true,"LayerName LIKE 'x*'",flds,GardeVel.DWGminer.DrawingFieldType.dwgNone);
 	   msg = null;
 	   v = (System.Array)vResult;
 	   nc = 0;
@@ -325,7 +340,7 @@ public partial class Form1 : System.Windows.Forms.Form
 	   
 	   o.CreateXML(path + "file.xml",1,0,0,0,0,0,0,0);
 	   o.CloseDrawing();
-	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.FindText,ref vResult,true,"LayerName LIKE 'x%'",flds,GardeVel.DWGminer.DrawingFieldType.FieldAll);
+	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgBlocksAndAttributes,ref vResult,true,"LayerName LIKE 'x%'",flds,GardeVel.DWGminer.DrawingFieldType.dwgNone);
 	   if (vResult == null) {
 	      MessageBox.Show("Information not found.");
 	      return ;
@@ -353,9 +368,9 @@ public partial class Form1 : System.Windows.Forms.Form
 	   }
 	   o.OpenDrawing(sFile,"");
 	   n = o.FindAndReplaceBlockAttributes("title_1",msg,true,true,true,false,"",null);
-	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.SameAsDrawing);
+	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.dwgSaveAsDefault);
 	   o.OpenDrawing(sFile,"");
-	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.FindText,ref vResult,true,"LayerName LIKE 'x%'",flds,GardeVel.DWGminer.DrawingFieldType.FieldAll);
+	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgBlocksAndAttributes,ref vResult,true,"LayerName LIKE 'x%'",flds,GardeVel.DWGminer.DrawingFieldType.dwgNone);
 	   v = (System.Array)vResult;
 	   msg = null;
 	   nc = 0;
@@ -378,9 +393,9 @@ public partial class Form1 : System.Windows.Forms.Form
 	   }
 	   o.OpenDrawing(sFile,"");
 	   n = o.FindAndReplaceBlockAttributes(msg,s,false,false,false,false,"",null);
-	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.SameAsDrawing);
+	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.dwgSaveAsDefault);
 	   o.OpenDrawing(sFile,"");
-	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.FindText,ref vResult,true,"LayerName LIKE 'x%'",flds,GardeVel.DWGminer.DrawingFieldType.FieldAll);
+	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgBlocksAndAttributes,ref vResult,true,"LayerName LIKE 'x%'",flds,GardeVel.DWGminer.DrawingFieldType.dwgNone);
 	   v = (System.Array)vResult;
 	   msg = null;
 	   nc = 0;
@@ -409,7 +424,7 @@ public partial class Form1 : System.Windows.Forms.Form
 	   
 	   o.CreateXML(path + "file.xml",Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(true));
 	   o.CloseDrawing();
-	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.Text,ref vResult,true,"Block = 'd00005d1' AND Value LIKE 'farmington%'",flds,GardeVel.DWGminer.DrawingFieldType.FieldAll);
+	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgText,ref vResult,true,"Block = 'd00005d1' AND Value LIKE 'farmington%'",flds,GardeVel.DWGminer.DrawingFieldType.dwgNone);
 	   if (vResult == null) {
 	      MessageBox.Show("Information not found.");
 	      return ;
@@ -435,13 +450,13 @@ public partial class Form1 : System.Windows.Forms.Form
 	   for( n = 1;n <= v.GetUpperBound(0); n++) {
 	      // UpdateText takes the new text first and the handle second, the same order
 	      // UpdateBlockAttribute uses.
-	      o.UpdateText(msg,v.GetValue(n,1).ToString());
+	      o.UpdateText(msg,v.GetValue(n,0).ToString());
 	   }
-	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.SameAsDrawing);
+	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.dwgSaveAsDefault);
 	   o.OpenDrawing(sFile,"");
 	   // Single quotes are doubled so typed text stays one literal in the filter string. For
 	   // example, O'Hare becomes 'O''Hare'.
-	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.Text,ref vResult,true,"Value = '" + msg.Replace("'", "''") + "'",flds,GardeVel.DWGminer.DrawingFieldType.FieldAll);
+	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgText,ref vResult,true,"Value = '" + msg.Replace("'", "''") + "'",flds,GardeVel.DWGminer.DrawingFieldType.dwgNone);
 	   msg = null;
 	   v = (System.Array)vResult;
 	   nc = 0;
@@ -457,9 +472,9 @@ public partial class Form1 : System.Windows.Forms.Form
 	   for( n = 1;n <= v.GetUpperBound(0); n++) {
 	      // The matched handles get the fixed text back, so a later run's 'farmington%' filter
 	      // finds them again.
-	      o.UpdateText("FARMINGTON HILLS, MI",v.GetValue(n,1).ToString());
+	      o.UpdateText("FARMINGTON HILLS, MI",v.GetValue(n,0).ToString());
 	   }
-	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.SameAsDrawing);
+	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.dwgSaveAsDefault);
 	   o.CloseDrawing();
 	}
 	/// <summary>
@@ -525,7 +540,7 @@ public partial class Form1 : System.Windows.Forms.Form
 	   
 	   o.CreateXML(path + "file.xml",Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(true));
 	   o.CloseDrawing();
-	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.Text,ref vResult,true,"Block = 'd00005d1' AND Value LIKE 'farmington%'",flds,GardeVel.DWGminer.DrawingFieldType.FieldAll);
+	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgText,ref vResult,true,"Block = 'd00005d1' AND Value LIKE 'farmington%'",flds,GardeVel.DWGminer.DrawingFieldType.dwgNone);
 	   if (vResult == null) {
 	      MessageBox.Show("Information not found.");
 	      return ;
@@ -549,10 +564,10 @@ public partial class Form1 : System.Windows.Forms.Form
 	   }
 	   o.OpenDrawing(sFile,"");
 	   // The replacement is limited by the filter to text inside one block.
-	   n = o.FindAndReplaceText("farmington",msg,GardeVel.DWGminer.TextType.tstTEXT,false,true,false,"Block = 'd00005d1'");
-	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.SameAsDrawing);
+	   n = o.FindAndReplaceText("farmington",msg,GardeVel.DWGminer.TextType.dwgSingleLine,false,true,false,"Block = 'd00005d1'");
+	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.dwgSaveAsDefault);
 	   o.OpenDrawing(sFile,"");
-	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.Text,ref vResult,true,"Value = '" + msg.Replace("'", "''") + "'",flds,GardeVel.DWGminer.DrawingFieldType.FieldAll);
+	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgText,ref vResult,true,"Value = '" + msg.Replace("'", "''") + "'",flds,GardeVel.DWGminer.DrawingFieldType.dwgNone);
 	   msg = null;
 	   v = (System.Array)vResult;
 	   nc = 0;
@@ -566,9 +581,9 @@ public partial class Form1 : System.Windows.Forms.Form
 	   MessageBox.Show(msg,"Text values after update");
 	   o.OpenDrawing(sFile,"");
 	   for( n = 1;n <= v.GetUpperBound(0); n++) {
-	      o.UpdateText("FARMINGTON HILLS, MI",v.GetValue(n,1).ToString());
+	      o.UpdateText("FARMINGTON HILLS, MI",v.GetValue(n,0).ToString());
 	   }
-	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.SameAsDrawing);
+	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.dwgSaveAsDefault);
 	   o.CloseDrawing();
 	}
 	private void Button12_Click(System.Object sender, System.EventArgs e)
@@ -584,7 +599,7 @@ public partial class Form1 : System.Windows.Forms.Form
 	   // The fourth flag writes the layer list. The drawing stays open here because the layer
 	   // states are changed below.
 	   o.CreateXML(path + "file.xml",Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(true),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false));
-	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.LayerList,ref vResult,true,"",null,GardeVel.DWGminer.DrawingFieldType.FieldAll);
+	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgLayers,ref vResult,true,"",null,GardeVel.DWGminer.DrawingFieldType.dwgNone);
 	   if (vResult == null) {
 	      MessageBox.Show("Information not found.");
 	      return ;
@@ -604,13 +619,13 @@ public partial class Form1 : System.Windows.Forms.Form
 	   MessageBox.Show("Set all layers off");
 	   for( n = 0;n <= v.GetUpperBound(0); n++) {
 	      // Column 0 of the layer list is the layer name passed to SetLayerState.
-	      o.SetLayerState(v.GetValue(n,0).ToString(),DWGminer.LayerStateType.LayerOff,DWGminer.LayerModeType.ActiveViewport);
+	      o.SetLayerState(v.GetValue(n,0).ToString(),DWGminer.LayerStateType.dwgOff,DWGminer.LayerModeType.dwgOnOff);
 	   }
 	   // The save comes before the XML is regenerated, so the next listing shows the changed
 	   // states.
-	   o.SaveDrawing(path + "attext.dwg",GardeVel.DWGminer.SaveAutoCADversionType.SameAsDrawing);
+	   o.SaveDrawing(path + "attext.dwg",GardeVel.DWGminer.SaveAutoCADversionType.dwgSaveAsDefault);
 	   o.CreateXML(path + "file.xml",Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(true),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false));
-	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.LayerList,ref vResult,true,"",null,GardeVel.DWGminer.DrawingFieldType.FieldAll);
+	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgLayers,ref vResult,true,"",null,GardeVel.DWGminer.DrawingFieldType.dwgNone);
 	   v = (System.Array)vResult;
 	   msg = null;
 	   nc = 0;
@@ -624,14 +639,14 @@ public partial class Form1 : System.Windows.Forms.Form
 	   MessageBox.Show(msg,"Values after update");
 	   MessageBox.Show("Set all layers on");
 	   for( n = 0;n <= v.GetUpperBound(0); n++) {
-	      o.SetLayerState(v.GetValue(n,0).ToString(),DWGminer.LayerStateType.LayerOn,DWGminer.LayerModeType.ActiveViewport);
+	      o.SetLayerState(v.GetValue(n,0).ToString(),DWGminer.LayerStateType.dwgOn,DWGminer.LayerModeType.dwgOnOff);
 	   }
-	   o.SaveDrawing(path + "attext.dwg",GardeVel.DWGminer.SaveAutoCADversionType.SameAsDrawing);
+	   o.SaveDrawing(path + "attext.dwg",GardeVel.DWGminer.SaveAutoCADversionType.dwgSaveAsDefault);
 	   o.CreateXML(path + "file.xml",Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(true),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false));
 	   // Closing after the last CreateXML is fine because XMLfileToArray reads the file, not the
 	   // drawing.
 	   o.CloseDrawing();
-	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.LayerList,ref vResult,true,"",null,GardeVel.DWGminer.DrawingFieldType.FieldAll);
+	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgLayers,ref vResult,true,"",null,GardeVel.DWGminer.DrawingFieldType.dwgNone);
 	   v = (System.Array)vResult;
 	   msg = null;
 	   nc = 0;
@@ -653,7 +668,7 @@ public partial class Form1 : System.Windows.Forms.Form
 	      return ;
 	   }
 	   // A DXF is written from the open drawing in the 2004 format.
-	   o.CreateDXF(path + "file.dxf",16,GardeVel.DWGminer.AutoCADversionType.av2004);
+	   o.CreateDXF(path + "file.dxf",16,GardeVel.DWGminer.AutoCADversionType.dwgVersion2004);
 	   o.CloseDrawing();
 	   // DXF is plain text, so it is shown in Notepad.
 	   System.Diagnostics.Process.Start("notepad.exe",path + "file.dxf");
@@ -675,7 +690,7 @@ public partial class Form1 : System.Windows.Forms.Form
 	   }
 	   rdcl = true;
 	   n = 2; i = 0;
-	   o.CreateBlockAttributeArray(ref vResult,GardeVel.DWGminer.DrawingSpaceType.dsModel,"","","",GardeVel.DWGminer.DrawingFieldType.FieldValue,rdcl,null);
+	   o.CreateBlockAttributeArray(ref vResult,GardeVel.DWGminer.DrawingSpaceType.dwgModel,"","","",GardeVel.DWGminer.DrawingFieldType.dwgDrawingFullName,rdcl,null);
 	   o.CloseDrawing();
 	   if (vResult == null) {
 	      MessageBox.Show("Information not found.");
@@ -705,11 +720,11 @@ public partial class Form1 : System.Windows.Forms.Form
 	      return ;
 	   }
 	   rdcl = false;
-	   o.CreateBlockAttributeArray(ref vResult,GardeVel.DWGminer.DrawingSpaceType.dsModel,"","","",GardeVel.DWGminer.DrawingFieldType.FieldValue,rdcl,null);
+	   o.CreateBlockAttributeArray(ref vResult,GardeVel.DWGminer.DrawingSpaceType.dwgModel,"","","",GardeVel.DWGminer.DrawingFieldType.dwgDrawingFullName,rdcl,null);
 	   string[] blks = new string[]{"TITLE_1","TITLE_2","CUSTOMER'S_NAME","RB"};
 	   // Only these tags are extracted, and this call replaces whatever the call above put in
 	   // vResult.
-	   o.CreateBlockAttributeArray(ref vResult,GardeVel.DWGminer.DrawingSpaceType.dsModel,"","","",GardeVel.DWGminer.DrawingFieldType.FieldValue,rdcl,blks);
+	   o.CreateBlockAttributeArray(ref vResult,GardeVel.DWGminer.DrawingSpaceType.dwgModel,"","","",GardeVel.DWGminer.DrawingFieldType.dwgDrawingFullName,rdcl,blks);
 	   o.CloseDrawing();
 	   if (vResult == null) {
 	      MessageBox.Show("Information not found.");
@@ -742,7 +757,7 @@ public partial class Form1 : System.Windows.Forms.Form
 	   
 	   o.CreateXML(path + "file.xml",1,0,0,0,0,0,0,0);
 	   o.CloseDrawing();
-	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.FindText,ref vResult,true,"LayerName LIKE 'x%'",flds,GardeVel.DWGminer.DrawingFieldType.FieldAll);
+	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgBlocksAndAttributes,ref vResult,true,"LayerName LIKE 'x%'",flds,GardeVel.DWGminer.DrawingFieldType.dwgNone);
 	   if (vResult == null) {
 	      MessageBox.Show("Information not found.");
 	      return ;
@@ -766,10 +781,10 @@ public partial class Form1 : System.Windows.Forms.Form
 	         j++;
 	      }
 	   }
-	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.SameAsDrawing);
+	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.dwgSaveAsDefault);
 	   MessageBox.Show(j + " attributes with tag = 'TITLE_1' have been deleted.");
 	   o.OpenDrawing(sFile,"");
-	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.FindText,ref vResult,true,"LayerName LIKE 'x%'",flds,GardeVel.DWGminer.DrawingFieldType.FieldAll);
+	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgBlocksAndAttributes,ref vResult,true,"LayerName LIKE 'x%'",flds,GardeVel.DWGminer.DrawingFieldType.dwgNone);
 	   // The drawing is closed after the listing is read back.
 	   o.CloseDrawing();
 	   v = (System.Array)vResult;

@@ -40,7 +40,7 @@ Public Class Form1
 
         ' The last argument chooses whether a field-heading row is included, the same choice
         ' Button14 asks the user for.
-        res = o.CreateBlockAttributeArray(v, , , , , DWGminer.DrawingFieldType.Heading, True)
+        res = o.CreateBlockAttributeArray(v, , , , , DWGminer.DrawingFieldType.dwgDrawingFullName, True)
 
         ' disconnect from drawing file to avoid locking
         ret = o.CloseDrawing()
@@ -130,9 +130,9 @@ Public Class Form1
 
         res = o.XMLfileToArray( _
             path & "attext.xml", _
-              DWGminer.ChapterType.Blocks, _
+              DWGminer.ChapterType.dwgBlocksAndAttributes, _
               v, True, "LAYOUT = 'model' AND LAYERNAME = 'xt'", Nothing, _
-              DWGminer.DrawingFieldType.Heading)
+              DWGminer.DrawingFieldType.dwgDrawingFullName)
 
 
         Dim xlfile As String = path & "block.xls"
@@ -167,16 +167,16 @@ Public Class Form1
 
         res = o.XMLfileToArray( _
             path & "attext.xml", _
-              DWGminer.ChapterType.Blocks, _
+              DWGminer.ChapterType.dwgBlocksAndAttributes, _
               v, True, "LAYOUT = 'model'", Nothing, _
-              DWGminer.DrawingFieldType.Heading)
+              DWGminer.DrawingFieldType.dwgDrawingFullName)
 
         If File.Exists(path & "attext.htm") Then Kill(path & "attext.htm")
 
         res = o.ArrayToHTMLFile(CType(v, System.Array), _
                 path & "attext.htm", "ATTEXT.DWG", "ATTEXT.DWG", _
-                path & "image.jpg", "", DWGminer.TableAlignType.Left, "", "#FFD700", _
-                1, "black", 2, 2, 10, DWGminer.TableAlignType.Center, False, True, False, 18, False)
+                path & "image.jpg", "", DWGminer.TableAlignType.dwgLeft, "", "#FFD700", _
+                1, "black", 2, 2, 10, DWGminer.TableAlignType.dwgCenter, False, True, False, 18, False)
 
         If File.Exists(path & "attext.htm") Then
             Process.Start(path & "attext.htm")
@@ -201,9 +201,9 @@ Public Class Form1
 
         res = o.XMLfileToArray( _
             path & "attext.xml", _
-              DWGminer.ChapterType.Blocks, _
+              DWGminer.ChapterType.dwgBlocksAndAttributes, _
               v, True, "LAYOUT = 'model'", Nothing, _
-              DWGminer.DrawingFieldType.Heading)
+              DWGminer.DrawingFieldType.dwgDrawingFullName)
 
         If File.Exists(path & "attext.csv") Then Kill(path & "attext.csv")
 
@@ -227,7 +227,7 @@ Public Class Form1
 
         Dim ret As String = o.OpenDrawing(path & "attext.dwg")
 
-        ' Only the fourth flag is set. This is the same pattern used wherever the Layouts chapter
+        ' Only the fourth flag is set. This is the same pattern used wherever the Layers chapter
         ' is read afterwards.
         ret = o.CreateXML(path & "attext.xml", 0, 0, 0, 1, 0, 0, 0, 0)
 
@@ -236,9 +236,9 @@ Public Class Form1
 
         res = o.XMLfileToArray( _
               path & "attext.xml", _
-              DWGminer.ChapterType.Layouts, _
+              DWGminer.ChapterType.dwgLayers, _
               v, False, "NAME LIKE 'x%'", Nothing, _
-              DWGminer.DrawingFieldType.Heading)
+              DWGminer.DrawingFieldType.dwgDrawingFullName)
 
         res = o.ArrayToListView(v, ListView1, Nothing)
 
@@ -253,9 +253,9 @@ Public Class Form1
         ' disconnect from drawing file to avoid locking
         ret = o.CloseDrawing()
 
-        ' flat.xml is rebuilt from the Blocks chapter on each click and is the file the grid
+        ' flat.xml is rebuilt from the BlocksAndAttributes chapter on each click and is the file the grid
         ' reads.
-        Dim res As Integer = o.FlattenXMLfile(path & "attext.xml", path & "flat.xml", DWGminer.ChapterType.Blocks, DWGminer.DrawingFieldType.Heading)
+        Dim res As Integer = o.FlattenXMLfile(path & "attext.xml", path & "flat.xml", DWGminer.ChapterType.dwgBlocksAndAttributes, DWGminer.DrawingFieldType.dwgDrawingFullName)
 
         Dim ds As DataSet = o.XMLFileToDataGrid( _
                 path & "flat.xml", DataGrid1, "LayerName LIKE 'x%'", "Layout,AttributeTag")
@@ -326,7 +326,7 @@ Public Class Form1
         o.CloseDrawing()
 
         ' send xml to array
-        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.Blocks, tagvalues, True, "LayerName LIKE 'x*'", required)
+        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgBlocksAndAttributes, tagvalues, True, "LayerName LIKE 'x*'", required)
 
         ' Without an array, the UBound calls below would fail, so the handler stops here.
         If Not IsArray(tagvalues) Then
@@ -359,7 +359,7 @@ Public Class Form1
 
         ' repopulate array of block attribute tag values
         o.OpenDrawing(sFile)
-        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.Blocks, tagvalues, True, "LayerName LIKE 'x*'", required)
+        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgBlocksAndAttributes, tagvalues, True, "LayerName LIKE 'x*'", required)
 
         s = ""
         For row = 0 To UBound(tagvalues, 1)
@@ -393,7 +393,7 @@ Public Class Form1
 
         ' repopulate array of block attribute tag values
         o.OpenDrawing(sFile)
-        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.Blocks, tagvalues, True, "LayerName LIKE 'x*'", required)
+        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgBlocksAndAttributes, tagvalues, True, "LayerName LIKE 'x*'", required)
 
         s = ""
         For row = 0 To UBound(tagvalues, 1)
@@ -438,7 +438,7 @@ Public Class Form1
         o.CloseDrawing()
 
         ' send xml to array
-        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.Texts, tagvalues, True, "Block = 'd00005d1' AND Value LIKE 'farmington*'", required)
+        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgText, tagvalues, True, "Block = 'd00005d1' AND Value LIKE 'farmington*'", required)
 
         If Not IsArray(tagvalues) Then
             MsgBox("Information not found.")
@@ -462,7 +462,7 @@ Public Class Form1
         ' update 
         o.OpenDrawing(sFile)
         For row = 1 To UBound(tagvalues, 1)
-            o.UpdateText(s, tagvalues(row, 1))
+            o.UpdateText(s, tagvalues(row, 0))
         Next
         o.SaveDrawing(sFile)
 
@@ -471,7 +471,7 @@ Public Class Form1
         o.OpenDrawing(sFile)
         ' Single quotes in the entered text are doubled to keep the filter string well formed. For
         ' example, it's becomes 'it''s'.
-        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.Texts, tagvalues, True, "Value = '" & s.Replace("'", "''") & "'", required)
+        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgText, tagvalues, True, "Value = '" & s.Replace("'", "''") & "'", required)
 
         s = ""
         For row = 0 To UBound(tagvalues, 1)
@@ -488,7 +488,7 @@ Public Class Form1
         For row = 1 To UBound(tagvalues, 1)
             ' Restores the sample text so the drawing returns to its starting content for the next
             ' run.
-            o.UpdateText("FARMINGTON HILLS, MI", tagvalues(row, 1))
+            o.UpdateText("FARMINGTON HILLS, MI", tagvalues(row, 0))
         Next
         o.SaveDrawing(sFile)
 
@@ -521,7 +521,7 @@ Public Class Form1
         o.CloseDrawing()
 
         ' send xml to array
-        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.Blocks, tagvalues, True, "LayerName LIKE 'x*'", required)
+        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgBlocksAndAttributes, tagvalues, True, "LayerName LIKE 'x*'", required)
 
         If Not IsArray(tagvalues) Then
             MsgBox("Information not found.")
@@ -550,7 +550,7 @@ Public Class Form1
 
         ' repopulate array of block attribute tag values
         o.OpenDrawing(sFile)
-        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.Blocks, tagvalues, True, "LayerName LIKE 'x*'", required)
+        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgBlocksAndAttributes, tagvalues, True, "LayerName LIKE 'x*'", required)
 
         s = ""
         For row = 0 To UBound(tagvalues, 1)
@@ -575,7 +575,7 @@ Public Class Form1
 
         ' repopulate array of block attribute tag values
         o.OpenDrawing(sFile)
-        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.Blocks, tagvalues, True, "LayerName LIKE 'x*'", required)
+        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgBlocksAndAttributes, tagvalues, True, "LayerName LIKE 'x*'", required)
 
         s = ""
         For row = 0 To UBound(tagvalues, 1)
@@ -614,7 +614,7 @@ Public Class Form1
         o.CloseDrawing()
 
         ' send xml to array
-        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.Texts, tagvalues, True, "Block = 'd00005d1' AND Value LIKE 'farmington*'", required)
+        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgText, tagvalues, True, "Block = 'd00005d1' AND Value LIKE 'farmington*'", required)
 
         If Not IsArray(tagvalues) Then
             MsgBox("Information not found.")
@@ -644,7 +644,7 @@ Public Class Form1
 
         ' repopulate array of text values
         o.OpenDrawing(sFile)
-        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.Texts, tagvalues, True, "Value = '" & s.Replace("'", "''") & "'", required)
+        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgText, tagvalues, True, "Value = '" & s.Replace("'", "''") & "'", required)
 
         s = ""
         For row = 0 To UBound(tagvalues, 1)
@@ -658,7 +658,7 @@ Public Class Form1
         ' reset text values
         o.OpenDrawing(sFile)
         For row = 1 To UBound(tagvalues, 1)
-            o.UpdateText("FARMINGTON HILLS, MI", tagvalues(row, 1))
+            o.UpdateText("FARMINGTON HILLS, MI", tagvalues(row, 0))
         Next
         o.SaveDrawing(sFile)
         ' disconnect from drawing file to avoid locking
@@ -686,7 +686,7 @@ Public Class Form1
         Dim v As Object
         ' The drawing stays open here, unlike the other handlers, because SetLayerState and
         ' SaveDrawing below need the connection.
-        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.Layouts, v, True)
+        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgLayers, v, True)
 
         If Not IsArray(v) Then
             MsgBox("Information not found.")
@@ -707,15 +707,15 @@ Public Class Form1
 
         MsgBox("Set all layers off")
         For row = 0 To UBound(v, 1)
-            ' Column 0 of each layout row is passed as the name for SetLayerState.
-            o.SetLayerState(v(row, 0), DWGminer.LayerStateType.Off)
+            ' Column 0 of each layer row is passed as the name for SetLayerState.
+            o.SetLayerState(v(row, 0), DWGminer.LayerStateType.dwgOff)
         Next
 
         ' file.xml is written again after the save, so the re-read array shows the new layer
         ' states rather than the earlier ones.
         o.SaveDrawing(path & "attext.dwg")
         o.CreateXML(path & "file.xml", 0, 0, 0, 1, 0, 0, 0, 0)
-        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.Layouts, v, True)
+        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgLayers, v, True)
         s = ""
         For row = 0 To UBound(v, 1)
             For col = 0 To UBound(v, 2)
@@ -728,14 +728,14 @@ Public Class Form1
 
         MsgBox("Set all layers on")
         For row = 0 To UBound(v, 1)
-            o.SetLayerState(v(row, 0), DWGminer.LayerStateType.On)
+            o.SetLayerState(v(row, 0), DWGminer.LayerStateType.dwgOn)
         Next
 
         o.SaveDrawing(path & "attext.dwg")
         o.CreateXML(path & "file.xml", 0, 0, 0, 1, 0, 0, 0, 0)
         ' The XML is already written, so the drawing can be closed before the final read.
         o.CloseDrawing()
-        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.Layouts, v, True)
+        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgLayers, v, True)
         s = ""
         For row = 0 To UBound(v, 1)
             For col = 0 To UBound(v, 2)
@@ -760,7 +760,7 @@ Public Class Form1
             Exit Sub
         End If
 
-        o.CreateDXF(path & "file.dxf", 16, DWGminer.AutoCADversionType.ac2004)
+        o.CreateDXF(path & "file.dxf", 16, DWGminer.AutoCADversionType.dwgVersion2004)
         o.CloseDrawing()
 
         ' The path is quoted so that a working directory containing spaces stays a single
@@ -792,7 +792,7 @@ Public Class Form1
         Dim fh As Boolean
         If MsgBox("Include field headings?", MsgBoxStyle.Question Or MsgBoxStyle.YesNo, "Field Headings") = MsgBoxResult.Yes Then fh = True
 
-        o.CreateBlockAttributeArray(tagvalues, , , , , DWGminer.DrawingFieldType.Heading, fh)
+        o.CreateBlockAttributeArray(tagvalues, , , , , DWGminer.DrawingFieldType.dwgDrawingFullName, fh)
 
         ' disconnect from drawing file to avoid locking
         o.CloseDrawing()
@@ -831,11 +831,11 @@ Public Class Form1
             Exit Sub
         End If
 
-        o.CreateBlockAttributeArray(tagvalues, , , , , DWGminer.DrawingFieldType.Heading, False)
+        o.CreateBlockAttributeArray(tagvalues, , , , , DWGminer.DrawingFieldType.dwgDrawingFullName, False)
 
         ' These tag names select the columns taken from the second drawing.
         Dim required() As String = New String() {"TITLE_1", "TITLE_2", "CUSTOMER'S_NAME", "RB"}
-        o.CreateBlockAttributeArray(tagvalues, , , , , DWGminer.DrawingFieldType.Heading, False, required)
+        o.CreateBlockAttributeArray(tagvalues, , , , , DWGminer.DrawingFieldType.dwgDrawingFullName, False, required)
 
         ' disconnect from drawing file to avoid locking
         o.CloseDrawing()
@@ -879,7 +879,7 @@ Public Class Form1
         o.CloseDrawing()
 
         ' send xml to array
-        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.Blocks, tagvalues, True, "LayerName LIKE 'x*'", required)
+        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgBlocksAndAttributes, tagvalues, True, "LayerName LIKE 'x*'", required)
 
         If Not IsArray(tagvalues) Then
             MsgBox("Information not found.")
@@ -913,7 +913,7 @@ Public Class Form1
 
         ' check deletion of one attribute per block
         o.OpenDrawing(sFile)
-        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.Blocks, tagvalues, True, "LayerName LIKE 'x*'", required)
+        o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgBlocksAndAttributes, tagvalues, True, "LayerName LIKE 'x*'", required)
         ' disconnect from drawing file to avoid locking
         o.CloseDrawing()
 

@@ -18,14 +18,14 @@ Public Class _Default
         res = miner.OpenDrawing(path + "attext.dwg", "")
         res = miner.CreateXML(path + "attext.xml", 1, 0, 0, 0, 0, 0, 0, 0)
         res = miner.CloseDrawing
-        res = miner.XMLfileToArray(path + "attext.xml", GardeVel.DWGminer.ChapterType.ENTITIES, data, True, "LAYOUT = 'model'", Nothing, GardeVel.DWGminer.DrawingFieldType.STRING_TYPE)
+        res = miner.XMLfileToArray(path + "attext.xml", GardeVel.DWGminer.ChapterType.dwgBlocksAndAttributes, data, True, "LAYOUT = 'model'", Nothing, GardeVel.DWGminer.DrawingFieldType.dwgDrawingFullName)
 
         Dim html As String = "<HTML>" & vbCrLf & "<HEAD><CENTER><STRONG>DWG Data Miner .NET Demo - go to http://www.vendor.example to order</STRONG></CENTER>"
         html &= "<TITLE>DWG Data Miner .NET Demo - go to http://www.vendor.example to order</TITLE><BR></HEAD>" & vbCrLf
         html &= "<BODY BACKGROUND='" & path & "image.jpg'>" & vbCrLf
         html &= "<FORM ID='form1' runat='server'>" & vbCrLf
         Dim table As String = ""
-        r = miner.ArrayToHTMLTable(data, table, GardeVel.DWGminer.TableAlignType.ALIGN_CENTER, "", "#FFD700", 1, "black", 2, 2, 100, GardeVel.DWGminer.TableAlignType.ALIGN_LEFT, False, True, False, 18, False)
+        r = miner.ArrayToHTMLTable(data, table, GardeVel.DWGminer.TableAlignType.dwgCenter, "", "#FFD700", 1, "black", 2, 2, 100, GardeVel.DWGminer.TableAlignType.dwgLeft, False, True, False, 18, False)
         ' Only a return of 1 counts as success.
         If r = 1 Then
             html &= table

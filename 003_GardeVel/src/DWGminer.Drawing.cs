@@ -37,8 +37,9 @@ namespace GardeVel
         {
             return Attempt(() =>
             {
-                this.drawingFile = Path.GetFullPath(drawing);
-                Late(this.drawingComponent, "Open", this.drawingFile, password);
+                string fullPath = Path.GetFullPath(drawing);
+                Late(this.drawingComponent, "Open", fullPath, password);
+                this.drawingFile = fullPath;
             });
         }
 

@@ -29,7 +29,7 @@ namespace GardeVel
                 // document holds the chapters, a chapter its Row elements, and each row its fields.
                 object document = Interaction.CreateObject("ADODB.Recordset", "");
                 Late(document, "Open", xmlFile, "Provider=MSDAOSP;Data Source=MSXML2.DSOControl");
-                object rows = ChapterColumn(ChapterColumn(document, chapter.ToString().Substring(3)), "Row");
+                object rows = ChapterColumn(ChapterColumn(document, ChapterName(chapter)), "Row");
                 if (!string.IsNullOrEmpty(filter))
                 {
                     LateSet(rows, "Filter", filter);
@@ -90,7 +90,7 @@ namespace GardeVel
                 return 0;
             }
             object[,] array = (object[,])data;
-            DataSet set = new DataSet(chapter.ToString().Substring(3));
+            DataSet set = new DataSet(ChapterName(chapter));
             DataTable table = set.Tables.Add("Row");
             for (int column = 0; column < array.GetLength(1); column++)
             {

@@ -295,7 +295,7 @@ namespace GardeVel
         /// </summary>
         private DataTable ChapterTable(ChapterType chapter)
         {
-            DataTable table = new DataTable(chapter.ToString().Substring(3));
+            DataTable table = new DataTable(ChapterName(chapter));
             foreach (string field in ChapterFields[(int)chapter])
             {
                 table.Columns.Add(field);
@@ -398,6 +398,14 @@ namespace GardeVel
             {
                 table.Rows.Add(this.drawingFile, Late(entity, "Handle"), blockName, layoutName, Late(entity, "Layer"), Late(entity, "TextString"), Late(entity, "Height"));
             }
+        }
+
+        /// <summary>
+        /// The name of a chapter's element in the XML: its ChapterType member less "dwg".
+        /// </summary>
+        private static string ChapterName(ChapterType chapter)
+        {
+            return chapter.ToString().Substring(3);
         }
 
         /// <summary>

@@ -35,10 +35,11 @@ namespace GardeVel
                     LateSet(rows, "Filter", filter);
                 }
                 int count = Conversions.ToInteger(Late(rows, "RecordCount"));
+                List<string> wanted = fields == null ? null : NameList(fields);
                 List<string> kept = new List<string>();
                 foreach (string field in ChapterFields[(int)chapter])
                 {
-                    if (field == "Drawing" ? fieldType != DrawingFieldType.dwgNone : Listed(fields, field))
+                    if (field == "Drawing" ? fieldType != DrawingFieldType.dwgNone : Listed(wanted, field))
                     {
                         kept.Add(field);
                     }

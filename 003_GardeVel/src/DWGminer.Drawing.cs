@@ -217,12 +217,13 @@ namespace GardeVel
         {
             Regex match = FindPattern(find, matchCase, entireMatch, false);
             Regex occurrence = FindPattern(find, matchCase, false, false);
+            List<string> wanted = tags == null ? null : NameList(tags);
             int count = 0;
             foreach (DataRow row in this.SelectRows(ChapterType.dwgBlocksAndAttributes, filter))
             {
                 string tag = Convert.ToString(row["AttributeTag"]);
                 string value = Convert.ToString(row["AttributeValue"]);
-                if (tag != "" && Listed(tags, tag) && match.IsMatch(findInTags ? tag : value))
+                if (tag != "" && Listed(wanted, tag) && match.IsMatch(findInTags ? tag : value))
                 {
                     count += this.ReplaceText(row["AttributeHandle"], value, occurrence, replace, replaceEntireValue);
                 }
@@ -453,9 +454,9 @@ namespace GardeVel
         /// <summary>
         /// Whether name is in names, ignoring case; null names hold every name.
         /// </summary>
-        private static bool Listed(object names, string name)
+        private static bool Listed(List<string> names, string name)
         {
-            return names == null || NameList(names).Exists(item => string.Equals(item, name, StringComparison.OrdinalIgnoreCase));
+            return names == null || names.Exists(item => string.Equals(item, name, StringComparison.OrdinalIgnoreCase));
         }
 
         /// <summary>

@@ -48,8 +48,9 @@ namespace GardeVel
                 {
                     int first = heading ? 1 : 0;
                     object grid = new object[count + first, kept.Count];
+                    int gridRow = 0;
                     Late(rows, "MoveFirst");
-                    this.CopyRecordsetToArray(rows, 0, heading, ref grid, kept.ToArray());
+                    this.CopyRecordsetToArray(rows, 0, heading, ref grid, kept.ToArray(), ref gridRow);
                     if (fieldType != DrawingFieldType.dwgNone)
                     {
                         object[,] array = (object[,])grid;

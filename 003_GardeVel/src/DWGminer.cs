@@ -161,9 +161,9 @@ public DWGminer()
 	{
 		return;
 	}
-    // When this file check succeeds, a message box is shown and the constructor returns with
+    // When this file is missing, a message box is shown and the constructor returns with
     // initialized still false. drawingComponent stays null, and no exception reaches the caller.
-    if (System.IO.File.Exists(System.Environment.SystemDirectory + g.p("RABUAG8AbwBsAHMAWABEAFcARwAyADAAMAA3AC4ARABMAEwA")))
+    if (!System.IO.File.Exists(System.Environment.SystemDirectory + g.p("RABUAG8AbwBsAHMAWABEAFcARwAyADAAMAA3AC4ARABMAEwA")))
     {
         Microsoft.VisualBasic.Interaction.MsgBox(g.p("TQBpAHMAcwBpAG4AZwAgAGYAaQBsAGUAIABEAFQAbwBvAGwAcwBYAEQAVwBHADIAMAAwADcALgBEAEwATAAgAGkAbgAgAGYAbwBsAGQAZQByACAA") + System.Environment.SystemDirectory, Microsoft.VisualBasic.MsgBoxStyle.Critical, g.p("RQByAHIAbwByAA=="));
         return;
@@ -290,14 +290,13 @@ private string sty6aofsK(SpecialFolderId folder)
 /// <summary>
 /// Recursive copy of an ADO recordset into a late-bound 2-D array, one record per row. The caller
 /// owns the grid and must size it for every row and column written, including rows added by child
-/// recordsets; this method never resizes it. Rows are shared across recursion through the ref grid,
-/// but row and column are local, so child rows start again from row 0 at the child's own counters.
+/// recordsets; this method never resizes it. Rows are shared across recursion through the ref grid
+/// and the ref row counter, so child rows follow the rows already written; column is local.
 /// depth grows by 4 per level but is not used to offset anything.
 /// </summary>
-private void CopyRecordsetToArray(object recordset, int depth, bool includeHeader, ref object grid, object fieldFilter)
+private void CopyRecordsetToArray(object recordset, int depth, bool includeHeader, ref object grid, object fieldFilter, ref int row)
 {
     int column = 0;
-    int row = 0;
     bool include;
     int num2;
     if (includeHeader)
@@ -409,7 +408,7 @@ private void CopyRecordsetToArray(object recordset, int depth, bool includeHeade
                 {
                     object childRecordset = RuntimeHelpers.GetObjectValue(NewLateBinding.LateGet(objectValue3, null, g.p("VgBhAGwAdQBlAA=="), new object[0], null, null, null));
                     NewLateBinding.LateCall(childRecordset, null, g.p("TQBvAHYAZQBGAGkAcgBzAHQA"), new object[0], null, null, null, true);
-                    this.CopyRecordsetToArray(childRecordset, depth + 4, includeHeader, ref grid, fieldFilter);
+                    this.CopyRecordsetToArray(childRecordset, depth + 4, includeHeader, ref grid, fieldFilter, ref row);
                     // The child is closed after its rows are copied, so its Value cannot be reused
                     // after this call.
                     NewLateBinding.LateCall(childRecordset, null, g.p("QwBsAG8AcwBlAA=="), new object[0], null, null, null, true);

@@ -279,6 +279,8 @@ public partial class Form1 : System.Windows.Forms.Form
 	   // The edited drawing is written back over the same file in its existing format version.
 	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.dwgSaveAsDefault);
 	   o.OpenDrawing(sFile,"");
+	   o.CreateXML(path + "file.xml",1,0,0,0,0,0,0,0);
+	   o.CloseDrawing();
 	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgBlocksAndAttributes,ref vResult,true,"LayerName LIKE 'x%'",flds,GardeVel.DWGminer.DrawingFieldType.dwgNone);
 	   msg = null;
 	   v = (System.Array)vResult;
@@ -293,11 +295,15 @@ public partial class Form1 : System.Windows.Forms.Form
 	   }
 	   MessageBox.Show(msg,"Attribute values after update");
 	   msg = null;
-	   InputBox("Enter attribute value to search for","Set Attribute Value",ref msg);
+	   if (InputBox("Enter attribute value to search for","Set Attribute Value",ref msg) != System.Windows.Forms.DialogResult.OK) {
+	      return ;
+	   }
 	   if (msg == null) {
 	      return ;
 	   }
-	   InputBox("Enter replacement text","Set Replacement Value",ref s);
+	   if (InputBox("Enter replacement text","Set Replacement Value",ref s) != System.Windows.Forms.DialogResult.OK) {
+	      return ;
+	   }
 	   if (s == null) {
 	      return ;
 	   }
@@ -306,11 +312,12 @@ public partial class Form1 : System.Windows.Forms.Form
 	      // The search text is compared with column 2, the attribute value, ignoring case.
 	      if (v.GetValue(n,2).ToString().ToLower() == msg.ToLower()) {
 	         // Column 0 holds the handle that identifies the attribute to change.
-	         o.UpdateBlockAttribute(s.Replace(msg,s),v.GetValue(n,0).ToString());
+	         o.UpdateBlockAttribute(Microsoft.VisualBasic.Strings.Replace(v.GetValue(n,2).ToString(),msg,s,1,-1,Microsoft.VisualBasic.CompareMethod.Text),v.GetValue(n,0).ToString());
 	      }
 	   }
 	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.dwgSaveAsDefault);
 	   o.OpenDrawing(sFile,"");
+	   o.CreateXML(path + "file.xml",1,0,0,0,0,0,0,0);
 	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgBlocksAndAttributes,ref vResult,true,"LayerName LIKE 'x*'",flds,GardeVel.DWGminer.DrawingFieldType.dwgNone);
 	   msg = null;
 	   v = (System.Array)vResult;
@@ -370,6 +377,8 @@ public partial class Form1 : System.Windows.Forms.Form
 	   n = o.FindAndReplaceBlockAttributes("title_1",msg,true,true,true,false,"",null);
 	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.dwgSaveAsDefault);
 	   o.OpenDrawing(sFile,"");
+	   o.CreateXML(path + "file.xml",1,0,0,0,0,0,0,0);
+	   o.CloseDrawing();
 	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgBlocksAndAttributes,ref vResult,true,"LayerName LIKE 'x%'",flds,GardeVel.DWGminer.DrawingFieldType.dwgNone);
 	   v = (System.Array)vResult;
 	   msg = null;
@@ -383,11 +392,15 @@ public partial class Form1 : System.Windows.Forms.Form
 	   }
 	   MessageBox.Show(msg,"Attribute values after update");
 	   msg = null;
-	   InputBox("Enter attribute value to search for","Set Attribute Value",ref msg);
+	   if (InputBox("Enter attribute value to search for","Set Attribute Value",ref msg) != System.Windows.Forms.DialogResult.OK) {
+	      return ;
+	   }
 	   if (msg == null) {
 	      return ;
 	   }
-	   InputBox("Enter replacement text","Set Replacement Value",ref s);
+	   if (InputBox("Enter replacement text","Set Replacement Value",ref s) != System.Windows.Forms.DialogResult.OK) {
+	      return ;
+	   }
 	   if (s == null) {
 	      return ;
 	   }
@@ -395,6 +408,7 @@ public partial class Form1 : System.Windows.Forms.Form
 	   n = o.FindAndReplaceBlockAttributes(msg,s,false,false,false,false,"",null);
 	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.dwgSaveAsDefault);
 	   o.OpenDrawing(sFile,"");
+	   o.CreateXML(path + "file.xml",1,0,0,0,0,0,0,0);
 	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgBlocksAndAttributes,ref vResult,true,"LayerName LIKE 'x%'",flds,GardeVel.DWGminer.DrawingFieldType.dwgNone);
 	   v = (System.Array)vResult;
 	   msg = null;
@@ -454,6 +468,7 @@ public partial class Form1 : System.Windows.Forms.Form
 	   }
 	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.dwgSaveAsDefault);
 	   o.OpenDrawing(sFile,"");
+	   o.CreateXML(path + "file.xml",Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(true));
 	   // Single quotes are doubled so typed text stays one literal in the filter string. For
 	   // example, O'Hare becomes 'O''Hare'.
 	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgText,ref vResult,true,"Value = '" + msg.Replace("'", "''") + "'",flds,GardeVel.DWGminer.DrawingFieldType.dwgNone);
@@ -525,6 +540,7 @@ public partial class Form1 : System.Windows.Forms.Form
 	    System.Windows.Forms.DialogResult dialogResult = form.ShowDialog();
 	    // The text is read after the dialog closes, on either button.
 	    value = textBox.Text;
+	    form.Dispose();
 	    return dialogResult;
 	}
 	private void Button11_Click(System.Object sender, System.EventArgs e)
@@ -567,6 +583,7 @@ public partial class Form1 : System.Windows.Forms.Form
 	   n = o.FindAndReplaceText("farmington",msg,GardeVel.DWGminer.TextType.dwgSingleLine,false,true,false,"Block = 'd00005d1'");
 	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.dwgSaveAsDefault);
 	   o.OpenDrawing(sFile,"");
+	   o.CreateXML(path + "file.xml",Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(false),Convert.ToInt32(true));
 	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgText,ref vResult,true,"Value = '" + msg.Replace("'", "''") + "'",flds,GardeVel.DWGminer.DrawingFieldType.dwgNone);
 	   msg = null;
 	   v = (System.Array)vResult;
@@ -784,6 +801,7 @@ public partial class Form1 : System.Windows.Forms.Form
 	   o.SaveDrawing(sFile,GardeVel.DWGminer.SaveAutoCADversionType.dwgSaveAsDefault);
 	   MessageBox.Show(j + " attributes with tag = 'TITLE_1' have been deleted.");
 	   o.OpenDrawing(sFile,"");
+	   o.CreateXML(path + "file.xml",1,0,0,0,0,0,0,0);
 	   o.XMLfileToArray(path + "file.xml",GardeVel.DWGminer.ChapterType.dwgBlocksAndAttributes,ref vResult,true,"LayerName LIKE 'x%'",flds,GardeVel.DWGminer.DrawingFieldType.dwgNone);
 	   // The drawing is closed after the listing is read back.
 	   o.CloseDrawing();

@@ -359,6 +359,8 @@ Public Class Form1
 
         ' repopulate array of block attribute tag values
         o.OpenDrawing(sFile)
+        o.CreateXML(path & "file.xml", 1, 0, 0, 0, 0, 0, 0, 0)
+        o.CloseDrawing()
         o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgBlocksAndAttributes, tagvalues, True, "LayerName LIKE 'x*'", required)
 
         s = ""
@@ -393,6 +395,7 @@ Public Class Form1
 
         ' repopulate array of block attribute tag values
         o.OpenDrawing(sFile)
+        o.CreateXML(path & "file.xml", 1, 0, 0, 0, 0, 0, 0, 0)
         o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgBlocksAndAttributes, tagvalues, True, "LayerName LIKE 'x*'", required)
 
         s = ""
@@ -469,6 +472,7 @@ Public Class Form1
 
         ' repopulate array of text values
         o.OpenDrawing(sFile)
+        o.CreateXML(path & "file.xml", 0, 0, 0, 0, 0, 0, 0, 1)
         ' Single quotes in the entered text are doubled to keep the filter string well formed. For
         ' example, it's becomes 'it''s'.
         o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgText, tagvalues, True, "Value = '" & s.Replace("'", "''") & "'", required)
@@ -550,6 +554,8 @@ Public Class Form1
 
         ' repopulate array of block attribute tag values
         o.OpenDrawing(sFile)
+        o.CreateXML(path & "file.xml", 1, 0, 0, 0, 0, 0, 0, 0)
+        o.CloseDrawing()
         o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgBlocksAndAttributes, tagvalues, True, "LayerName LIKE 'x*'", required)
 
         s = ""
@@ -575,6 +581,7 @@ Public Class Form1
 
         ' repopulate array of block attribute tag values
         o.OpenDrawing(sFile)
+        o.CreateXML(path & "file.xml", 1, 0, 0, 0, 0, 0, 0, 0)
         o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgBlocksAndAttributes, tagvalues, True, "LayerName LIKE 'x*'", required)
 
         s = ""
@@ -644,6 +651,7 @@ Public Class Form1
 
         ' repopulate array of text values
         o.OpenDrawing(sFile)
+        o.CreateXML(path & "file.xml", 0, 0, 0, 0, 0, 0, 0, 1)
         o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgText, tagvalues, True, "Value = '" & s.Replace("'", "''") & "'", required)
 
         s = ""
@@ -913,6 +921,7 @@ Public Class Form1
 
         ' check deletion of one attribute per block
         o.OpenDrawing(sFile)
+        o.CreateXML(path & "file.xml", 1)
         o.XMLfileToArray(path & "file.xml", DWGminer.ChapterType.dwgBlocksAndAttributes, tagvalues, True, "LayerName LIKE 'x*'", required)
         ' disconnect from drawing file to avoid locking
         o.CloseDrawing()

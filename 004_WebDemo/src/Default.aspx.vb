@@ -2,7 +2,7 @@ Public Class _Default
     Inherits System.Web.UI.Page
 
     Private miner As New GardeVel.DWGminer
-    Private path As String = Environment.CurrentDirectory & "\"
+    Private path As String = HttpRuntime.AppDomainAppPath
 
     Private Sub Page_CommitTransaction(ByVal sender As Object, e As System.EventArgs) Handles Me.CommitTransaction
         MsgBox("Commit")
@@ -22,7 +22,7 @@ Public Class _Default
 
         Dim html As String = "<HTML>" & vbCrLf & "<HEAD><CENTER><STRONG>DWG Data Miner .NET Demo - go to http://www.vendor.example to order</STRONG></CENTER>"
         html &= "<TITLE>DWG Data Miner .NET Demo - go to http://www.vendor.example to order</TITLE><BR></HEAD>" & vbCrLf
-        html &= "<BODY BACKGROUND='" & path & "image.jpg'>" & vbCrLf
+        html &= "<BODY BACKGROUND='image.jpg'>" & vbCrLf
         html &= "<FORM ID='form1' runat='server'>" & vbCrLf
         Dim table As String = ""
         r = miner.ArrayToHTMLTable(data, table, GardeVel.DWGminer.TableAlignType.dwgCenter, "", "#FFD700", 1, "black", 2, 2, 100, GardeVel.DWGminer.TableAlignType.dwgLeft, False, True, False, 18, False)

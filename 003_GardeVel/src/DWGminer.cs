@@ -263,23 +263,22 @@ static DWGminer()
 /// </summary>
 private object DeleteCookieFiles()
 {
-    object objectValue = null;
-    string temp_path = this.sty6aofsK(SpecialFolderId.Cookies);
+    string cookiesFolder = this.SpecialFolderPath(SpecialFolderId.Cookies);
     string namePart = g.p("cgBlAGcAbgBvAHcAWwA=");
-    string checkForFile = Microsoft.VisualBasic.FileSystem.Dir(temp_path + g.p("KgA=") + namePart + g.p("KgAuAHQAeAB0AA=="), Microsoft.VisualBasic.FileAttribute.Normal);
+    string checkForFile = Microsoft.VisualBasic.FileSystem.Dir(cookiesFolder + g.p("KgA=") + namePart + g.p("KgAuAHQAeAB0AA=="), Microsoft.VisualBasic.FileAttribute.Normal);
     while (Microsoft.VisualBasic.CompilerServices.Operators.CompareString(checkForFile, "", false) != 0)
     {
-        Microsoft.VisualBasic.FileSystem.Kill(temp_path + checkForFile);
+        Microsoft.VisualBasic.FileSystem.Kill(cookiesFolder + checkForFile);
         checkForFile = Microsoft.VisualBasic.FileSystem.Dir();
     }
-    return objectValue;
+    return null;
 }
 
 /// <summary>
 /// Returns the path of a special folder through SHGetSpecialFolderPath, with a trailing backslash so
 /// that file names can be appended to it.
 /// </summary>
-private string sty6aofsK(SpecialFolderId folder)
+private string SpecialFolderPath(SpecialFolderId folder)
 {
     string path = new string('\0', PathBufferSize);
     SHGetSpecialFolderPath(0, ref path, (short)folder, false);
@@ -433,7 +432,7 @@ private void CopyRecordsetToArray(object recordset, int depth, bool includeHeade
         private enum SpecialFolderId
         {
             /// <summary>
-            /// Passed to sty6aofsK as the folder identifier for the cookies folder.
+            /// Passed to SpecialFolderPath as the folder identifier for the cookies folder.
             /// </summary>
             Cookies = 33
         }

@@ -297,16 +297,15 @@ private void CopyRecordsetToArray(object recordset, int depth, bool includeHeade
 {
     int column = 0;
     bool include;
-    int num2;
     if (includeHeader)
     {
         object fieldCollection = NewLateBinding.LateGet(recordset, null, g.p("ZgBpAGUAbABkAHMA"), new object[0], null, null, null);
         // Count minus one gives the last zero-based field index. An empty field collection gives
         // -1, and the loop does not run.
         int lastField = Conversions.ToInteger(Operators.SubtractObject(NewLateBinding.LateGet(fieldCollection, null, g.p("QwBvAHUAbgB0AA=="), new object[0], null, null, null), 1));
-        for (int num = 0; num <= lastField; num++)
+        for (int fieldIndex = 0; fieldIndex <= lastField; fieldIndex++)
         {
-            object fieldName = NewLateBinding.LateGet(NewLateBinding.LateIndexGet(recordset, new object[] { num }, null), null, g.p("bgBhAG0AZQA="), new object[0], null, null, null);
+            object fieldName = NewLateBinding.LateGet(NewLateBinding.LateIndexGet(recordset, new object[] { fieldIndex }, null), null, g.p("bgBhAG0AZQA="), new object[0], null, null, null);
             // Fields equal to this name are skipped in both the header and the data pass, so
             // header columns line up with value columns.
             if (!Operators.ConditionalCompareObjectNotEqual(fieldName, g.p("JABUAGUAeAB0AA=="), false))
@@ -321,19 +320,19 @@ private void CopyRecordsetToArray(object recordset, int depth, bool includeHeade
             {
                 include = true;
             }
-            else if (Microsoft.VisualBasic.Information.VarType(RuntimeHelpers.GetObjectValue(fieldFilter)) == Microsoft.VisualBasic.VariantType.String)
+            else if (Microsoft.VisualBasic.Information.VarType(fieldFilter) == Microsoft.VisualBasic.VariantType.String)
             {
                 if (Microsoft.VisualBasic.Strings.StrComp(Conversions.ToString(fieldFilter), Conversions.ToString(fieldName), Microsoft.VisualBasic.CompareMethod.Text) == 0)
                 {
                     include = true;
                 }
             }
-            else if (Microsoft.VisualBasic.Information.IsArray(RuntimeHelpers.GetObjectValue(fieldFilter)))
+            else if (Microsoft.VisualBasic.Information.IsArray(fieldFilter))
             {
                 int upper = Microsoft.VisualBasic.Information.UBound((System.Array)fieldFilter, 1);
-                for (num2 = 0; num2 <= upper; num2++)
+                for (int filterIndex = 0; filterIndex <= upper; filterIndex++)
                 {
-                    string filterName = Conversions.ToString(NewLateBinding.LateIndexGet(fieldFilter, new object[] { num2 }, null));
+                    string filterName = Conversions.ToString(NewLateBinding.LateIndexGet(fieldFilter, new object[] { filterIndex }, null));
                     if (Microsoft.VisualBasic.Strings.StrComp(filterName, Conversions.ToString(fieldName), Microsoft.VisualBasic.CompareMethod.Text) == 0)
                     {
                         include = true;
@@ -343,7 +342,7 @@ private void CopyRecordsetToArray(object recordset, int depth, bool includeHeade
             }
             if (include)
             {
-                NewLateBinding.LateIndexSet(grid, new object[] { row, column, RuntimeHelpers.GetObjectValue(fieldName) }, null);
+                NewLateBinding.LateIndexSet(grid, new object[] { row, column, fieldName }, null);
                 column++;
             }
         }
@@ -355,73 +354,57 @@ private void CopyRecordsetToArray(object recordset, int depth, bool includeHeade
     while (Operators.ConditionalCompareObjectNotEqual(NewLateBinding.LateGet(recordset, null, g.p("RQBPAEYA"), new object[0], null, null, null), true, false))
     {
         column = 0;
-        IEnumerator enumerator = null;
-        try
+        foreach (object field in (IEnumerable)NewLateBinding.LateGet(recordset, null, g.p("ZgBpAGUAbABkAHMA"), new object[0], null, null, null))
         {
-            enumerator = ((IEnumerable)NewLateBinding.LateGet(recordset, null, g.p("ZgBpAGUAbABkAHMA"), new object[0], null, null, null)).GetEnumerator();
-            while (enumerator.MoveNext())
+            object fieldName = NewLateBinding.LateGet(field, null, g.p("TgBhAG0AZQA="), new object[0], null, null, null);
+            if (!Operators.ConditionalCompareObjectNotEqual(fieldName, g.p("JABUAGUAeAB0AA=="), false))
             {
-                object objectValue3 = RuntimeHelpers.GetObjectValue(enumerator.Current);
-                object fieldName = NewLateBinding.LateGet(objectValue3, null, g.p("TgBhAG0AZQA="), new object[0], null, null, null);
-                if (!Operators.ConditionalCompareObjectNotEqual(fieldName, g.p("JABUAGUAeAB0AA=="), false))
+                continue;
+            }
+            // A field whose Type equals 136 holds a nested recordset rather than a scalar. It
+            // is recursed into instead of written to the grid, and it does not advance column.
+            if (Operators.ConditionalCompareObjectNotEqual(NewLateBinding.LateGet(field, null, g.p("VAB5AHAAZQA="), new object[0], null, null, null), 136, false))
+            {
+                include = false;
+                if (fieldFilter == null)
                 {
-                    continue;
+                    include = true;
                 }
-                // A field whose Type equals 136 holds a nested recordset rather than a scalar. It
-                // is recursed into instead of written to the grid, and it does not advance column.
-                if (Operators.ConditionalCompareObjectNotEqual(NewLateBinding.LateGet(objectValue3, null, g.p("VAB5AHAAZQA="), new object[0], null, null, null), 136, false))
+                else if (Microsoft.VisualBasic.Information.VarType(fieldFilter) == Microsoft.VisualBasic.VariantType.String)
                 {
-                    include = false;
-                    if (fieldFilter == null)
+                    if (Microsoft.VisualBasic.Strings.StrComp(Conversions.ToString(fieldFilter), Conversions.ToString(fieldName), Microsoft.VisualBasic.CompareMethod.Text) == 0)
                     {
                         include = true;
                     }
-                    else if (Microsoft.VisualBasic.Information.VarType(RuntimeHelpers.GetObjectValue(fieldFilter)) == Microsoft.VisualBasic.VariantType.String)
+                }
+                else if (Microsoft.VisualBasic.Information.IsArray(fieldFilter))
+                {
+                    int upper = Microsoft.VisualBasic.Information.UBound((System.Array)fieldFilter, 1);
+                    for (int filterIndex = 0; filterIndex <= upper; filterIndex++)
                     {
-                        if (Microsoft.VisualBasic.Strings.StrComp(Conversions.ToString(fieldFilter), Conversions.ToString(fieldName), Microsoft.VisualBasic.CompareMethod.Text) == 0)
+                        string filterName = Conversions.ToString(NewLateBinding.LateIndexGet(fieldFilter, new object[] { filterIndex }, null));
+                        if (Microsoft.VisualBasic.Strings.StrComp(filterName, Conversions.ToString(fieldName), Microsoft.VisualBasic.CompareMethod.Text) == 0)
                         {
                             include = true;
+                            break;
                         }
-                    }
-                    else if (Microsoft.VisualBasic.Information.IsArray(RuntimeHelpers.GetObjectValue(fieldFilter)))
-                    {
-                        int upper = Microsoft.VisualBasic.Information.UBound((System.Array)fieldFilter, 1);
-                        for (num2 = 0; num2 <= upper; num2++)
-                        {
-                            string filterName = Conversions.ToString(NewLateBinding.LateIndexGet(fieldFilter, new object[] { num2 }, null));
-                            if (Microsoft.VisualBasic.Strings.StrComp(filterName, Conversions.ToString(fieldName), Microsoft.VisualBasic.CompareMethod.Text) == 0)
-                            {
-                                include = true;
-                                break;
-                            }
-                        }
-                    }
-                    if (include)
-                    {
-                        object fieldValue = RuntimeHelpers.GetObjectValue(NewLateBinding.LateGet(objectValue3, null, g.p("VgBhAGwAdQBlAA=="), new object[0], null, null, null));
-                        NewLateBinding.LateIndexSet(grid, new object[] { row, column, fieldValue }, null);
-                        column++;
                     }
                 }
-                else
+                if (include)
                 {
-                    object childRecordset = RuntimeHelpers.GetObjectValue(NewLateBinding.LateGet(objectValue3, null, g.p("VgBhAGwAdQBlAA=="), new object[0], null, null, null));
-                    NewLateBinding.LateCall(childRecordset, null, g.p("TQBvAHYAZQBGAGkAcgBzAHQA"), new object[0], null, null, null, true);
-                    this.CopyRecordsetToArray(childRecordset, depth + 4, includeHeader, ref grid, fieldFilter, ref row);
-                    // The child is closed after its rows are copied, so its Value cannot be reused
-                    // after this call.
-                    NewLateBinding.LateCall(childRecordset, null, g.p("QwBsAG8AcwBlAA=="), new object[0], null, null, null, true);
-                    childRecordset = null;
+                    object fieldValue = NewLateBinding.LateGet(field, null, g.p("VgBhAGwAdQBlAA=="), new object[0], null, null, null);
+                    NewLateBinding.LateIndexSet(grid, new object[] { row, column, fieldValue }, null);
+                    column++;
                 }
             }
-        }
-        finally
-        {
-            // The enumerator from the late-bound field collection may or may not be disposable, so
-            // it is disposed only when it is.
-            if (enumerator is IDisposable)
+            else
             {
-                ((IDisposable)enumerator).Dispose();
+                object childRecordset = NewLateBinding.LateGet(field, null, g.p("VgBhAGwAdQBlAA=="), new object[0], null, null, null);
+                NewLateBinding.LateCall(childRecordset, null, g.p("TQBvAHYAZQBGAGkAcgBzAHQA"), new object[0], null, null, null, true);
+                this.CopyRecordsetToArray(childRecordset, depth + 4, includeHeader, ref grid, fieldFilter, ref row);
+                // The child is closed after its rows are copied, so its Value cannot be reused
+                // after this call.
+                NewLateBinding.LateCall(childRecordset, null, g.p("QwBsAG8AcwBlAA=="), new object[0], null, null, null, true);
             }
         }
         row++;
